@@ -32,11 +32,9 @@ Public Class Form1
         Dim objShell As IWshRuntimeLibrary.IWshShell_Class
         Dim objLink As IWshRuntimeLibrary.IWshShortcut
         Try
-            Dim g As Guid
-            g = New Guid("F935DC22-1CF0-11D0-ADB9-00C04FD58A0B")
-            ' The shell object is created late-bound from its class id. Any failure here or in
-            ' reading the link returns "", which callers reject by length.
-            objShell = CType(System.Activator.CreateInstance(Type.GetTypeFromCLSID(g)), IWshRuntimeLibrary.IWshShell_Class)
+            ' Any failure in creating the shell object or in reading the link returns "", which
+            ' callers reject by length.
+            objShell = New IWshRuntimeLibrary.IWshShell_Class
             objLink = objShell.CreateShortcut(LnkFilePath)
             objShell = Nothing
             LnkFilePath = objLink.TargetPath
