@@ -333,6 +333,7 @@ Public Class Form1
         ' Nothing is written unless the accept option is chosen.
         If RadioButton1.Checked Then
             If n > 0 Then
+                On Error GoTo shibai
                 For i = 0 To n - 1
                     ' Item i matches bat(i) because the list was filled in sorted order.
                     If CheckedListBox1.GetItemChecked(i) Then
@@ -365,6 +366,9 @@ Public Class Form1
                 MsgBox("安装器没有检测到UG，如果你已经安装UG，请手拖动UG图标到安装器。", MsgBoxStyle.Question, "梅雷提示")
             End If
         End If
+        Exit Sub
+shibai:
+        MsgBox("安装失败：" & Err.Description, MsgBoxStyle.Critical, "梅雷提示")
     End Sub
     ''' <summary>
     ''' Both options toggle together, so this one handler tracks either change.

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The child process for the steps that show a message box or reach End, which would stop the
 ''' test run. With no arguments it starts part.exe through its entry point. Otherwise it drops the
-''' shortcuts args(1..) on a new Form1, unticks item args(0) unless that is -1, chooses 同意 and
+''' shortcuts args(1..) on a new Form1, unticks item args(0) unless that is -1, holds the last
+''' argument open with the sharing named after a colon in args(0) (as in -1:Read), chooses 同意 and
 ''' clicks 安装, under a Chinese culture (ANSI code page 936) as the installer's users have. Each
 ''' message box's text is printed and the box closed; "open" is printed when the step returns.
 ''' </summary>
@@ -17,9 +18,12 @@ Public Module Driver
         Else
             Dim f As New 安装.Form1
             If args.Length > 1 Then Raise(f, "LB_DragDrop", DropArgs(args.Skip(1).ToArray()))
-            If args(0) <> "-1" Then Item(Of CheckedListBox)(f, "CheckedListBox1").SetItemChecked(CInt(args(0)), False)
+            Dim opts = args(0).Split(":"c)
+            Dim held = If(opts.Length > 1, New FileStream(args.Last(), FileMode.Open, FileAccess.Read, CType([Enum].Parse(GetType(FileShare), opts(1)), FileShare)), Nothing)
+            If opts(0) <> "-1" Then Item(Of CheckedListBox)(f, "CheckedListBox1").SetItemChecked(CInt(opts(0)), False)
             Item(Of RadioButton)(f, "RadioButton1").Checked = True
             Raise(f, "Button1_Click", EventArgs.Empty)
+            GC.KeepAlive(held)
         End If
         Console.WriteLine("open")
     End Sub
