@@ -104,12 +104,8 @@ Public Class InstallerTests
         Assert.StartsWith("安装完毕", Run("program", "0", nx10, nx85))
         Assert.Equal(Encoding.UTF8.GetPreamble().Concat(Encoding.UTF8.GetBytes("A" & vbCrLf & "C" & vbCrLf & program & vbCrLf & Environment.NewLine)), File.ReadAllBytes(Dat("nx10")))
         Assert.Equal("B" & Environment.NewLine, File.ReadAllText(Dat("nx85")))
-    End Sub
-
-    <Fact>
-    Public Sub InstallIntoADatHeldOpenElsewhereSaysItFailedAndStaysOpen()
-        Dim nx10 = Install("nx10", "10.0.0.0", True, "A")
-        Assert.Matches("(?s)^安装失败：.+\nopen\n$", Run("unwritable", "-1:Read", nx10, Dat("nx10")))
-        Assert.Matches("(?s)^安装失败：.+\nopen\n$", Run("unreadable", "-1:None", nx10, Dat("nx10")))
+        ' A dat that another program holds open is reported, and the window stays open.
+        Assert.Matches("(?s)^安装失败：.+\nopen\n$", Run("unwritable", "-1:Read", nx85, Dat("nx85")))
+        Assert.Matches("(?s)^安装失败：.+\nopen\n$", Run("unreadable", "-1:None", nx85, Dat("nx85")))
     End Sub
 End Class
