@@ -313,7 +313,7 @@ Public Class Form1
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         On Error Resume Next
-        Dim str, temp, double1 As String
+        Dim str, temp, lineText As String
         Dim lenth, i As Integer
         str = Application.StartupPath '获取软件的启动路径
         ' Under a double-byte ANSI code page, Asc is negative for double-byte characters. Such a
@@ -342,12 +342,12 @@ Public Class Form1
                         ' The file is read in the system ANSI encoding but written back as UTF-8.
                         Dim objs As System.IO.StreamReader = New System.IO.StreamReader(bat(i), System.Text.Encoding.Default)
                         Do While objs.EndOfStream <> True
-                            double1 = objs.ReadLine()
+                            lineText = objs.ReadLine()
                             ' Blank lines and any existing copy of this folder are dropped, then
                             ' the folder is appended once at the end. A second run therefore
                             ' leaves a single entry: "A","","C:\p" becomes "A","C:\p".
-                            If double1 <> str And double1 <> "" Then
-                                temp &= double1 & vbCrLf
+                            If lineText <> str And lineText <> "" Then
+                                temp &= lineText & vbCrLf
                             End If
                         Loop
                         objs.Close()
