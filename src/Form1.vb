@@ -47,7 +47,7 @@ Public Class Form1
 
     End Function
     Private Sub LB_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
-        Dim lenth1, lenth2, i, j, k As Integer
+        Dim lenth1, i, j, k As Integer
         Dim lenth As Long
         Dim temppp As String
         Dim vInfo As System.Diagnostics.FileVersionInfo
