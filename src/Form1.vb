@@ -5,9 +5,9 @@ Public Class Form1
 
     Private HY As String
     ''' <summary>
-    ''' bat(i), banben(i) and banbenhao(i) describe the same install. Only slots 0 to n-1 are valid.
+    ''' dat(i), banben(i) and banbenhao(i) describe the same install. Only slots 0 to n-1 are valid.
     ''' </summary>
-    Private bat(99) As String
+    Private dat(99) As String
     Private banben(99) As String
     Private banbenhao(99) As Double '存放版本号
     Private btemp As Double
@@ -71,15 +71,15 @@ Public Class Form1
                                 ' Entries are de-duplicated by the dat path, so several shortcuts
                                 ' to one install give one entry.
                                 For lenth = 0 To n - 1
-                                    If bat(lenth) = temp Then
+                                    If dat(lenth) = temp Then
                                         lenth1 = 1 ' 重复了
                                     End If
                                 Next
                                 If lenth1 = 0 Then
-                                    ' bat(n) is written before the version test. When the version
+                                    ' dat(n) is written before the version test. When the version
                                     ' is rejected n does not advance, so the next candidate
                                     ' overwrites that slot.
-                                    bat(n) = temp
+                                    dat(n) = temp
                                     vInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(tempp) ' 获取版本号（该文件显示给用户的版本号信息）
                                     pVersion = vInfo.ProductVersion
                                     bv = Val(pVersion)
@@ -97,8 +97,8 @@ Public Class Form1
         Next
         ' 版本号从小到大排序
         If n > 1 Then
-            ' bat, banben and banbenhao must be swapped together. List index i later selects
-            ' bat(i) when writing.
+            ' dat, banben and banbenhao must be swapped together. List index i later selects
+            ' dat(i) when writing.
             For i = 0 To n - 2
                 For j = i + 1 To n - 1
                     If banbenhao(j) < banbenhao(i) Then
@@ -108,9 +108,9 @@ Public Class Form1
                         temp = banben(j)
                         banben(j) = banben(i)
                         banben(i) = temp
-                        temp = bat(j)
-                        bat(j) = bat(i)
-                        bat(i) = temp
+                        temp = dat(j)
+                        dat(j) = dat(i)
+                        dat(i) = temp
                     End If
                 Next
             Next
@@ -255,12 +255,12 @@ Public Class Form1
                                     ' outer loop, whose upper bound was evaluated once at its
                                     ' start.
                                     For lenth = 0 To n - 1
-                                        If bat(lenth) = temp Then
+                                        If dat(lenth) = temp Then
                                             lenth1 = 1 ' 重复了
                                         End If
                                     Next
                                     If lenth1 = 0 Then
-                                        bat(n) = temp
+                                        dat(n) = temp
                                         Dim vInfo As System.Diagnostics.FileVersionInfo
                                         vInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(tempp) ' 获取版本号（该文件显示给用户的版本号信息）
                                         Dim pVersion As String
@@ -292,9 +292,9 @@ Public Class Form1
                         temp = banben(lenth)
                         banben(lenth) = banben(i)
                         banben(i) = temp
-                        temp = bat(lenth)
-                        bat(lenth) = bat(i)
-                        bat(i) = temp
+                        temp = dat(lenth)
+                        dat(lenth) = dat(i)
+                        dat(i) = temp
                     End If
                 Next
             Next
@@ -335,12 +335,12 @@ Public Class Form1
             If n > 0 Then
                 On Error GoTo shibai
                 For i = 0 To n - 1
-                    ' Item i matches bat(i) because the list was filled in sorted order.
+                    ' Item i matches dat(i) because the list was filled in sorted order.
                     If CheckedListBox1.GetItemChecked(i) Then
 
                         temp = ""
                         ' The file is read in the system ANSI encoding but written back as UTF-8.
-                        Dim objs As System.IO.StreamReader = New System.IO.StreamReader(bat(i), System.Text.Encoding.Default)
+                        Dim objs As System.IO.StreamReader = New System.IO.StreamReader(dat(i), System.Text.Encoding.Default)
                         Do While objs.EndOfStream <> True
                             lineText = objs.ReadLine()
                             ' Blank lines and any existing copy of this folder are dropped, then
@@ -353,7 +353,7 @@ Public Class Form1
                         objs.Close()
                         temp &= str & vbCrLf
 
-                        Dim fs As StreamWriter = New StreamWriter(bat(i), False, System.Text.Encoding.UTF8)
+                        Dim fs As StreamWriter = New StreamWriter(dat(i), False, System.Text.Encoding.UTF8)
                         ' WriteLine adds one more CRLF after the last entry.
                         fs.WriteLine(temp)
                         fs.Close()
