@@ -3,7 +3,7 @@ Imports IWshRuntimeLibrary
 
 Public Class Form1
 
-    Private HY As String
+    Private startupPath As String
     ''' <summary>
     ''' dat(i), banben(i) and banbenhao(i) describe the same install. Only slots 0 to n-1 are valid.
     ''' </summary>
@@ -162,8 +162,8 @@ Public Class Form1
         Me.Controls.Add(LB)
         key = ""
         n = 0
-        HY = Application.StartupPath '获取软件的启动路径
-        ml(0) = HY
+        startupPath = Application.StartupPath '获取软件的启动路径
+        ml(0) = startupPath
 
         ml(1) = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
 
